@@ -1,0 +1,51 @@
+using Microsoft.Win32;
+using System.Windows.Forms;
+
+namespace GSM_GPI
+{
+    public class RegistryFunc
+    {
+        // Create RegestryKey(s)
+
+        public static RegistryKey regCompany;
+        public static RegistryKey regProduct;
+        public static RegistryKey regSoftware;
+        public static RegistryKey regVersion;
+        public static RegistryKey regXMLError;
+        public static string sTMAParent = "";
+        public static string sXMLArchive = "";
+        public static string sXMLDrive = "";
+        public static string sXMLError = "";
+        public static string sXMLPath = "";
+        public static string GSMXMLOUTPath = "";
+
+        // Get XMLOUT Path
+        public static void regOptions()
+        {
+            // Created with the export path default when the key is missing.
+            regVersion = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\\SydaVex\\SELVENEX", true);
+            if (regVersion == null)
+            {
+                regVersion = Registry.CurrentUser.CreateSubKey(@"SOFTWARE\\SydaVex\\SELVENEX");
+                regVersion.SetValue("GSMXMLOUTPath", @"C:\Tmaxml\XMLOUT\GSM");
+            }
+            // This opens a subkey named after the value; if it is absent the product key itself is
+            // used.
+            regVersion = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\\SydaVex\\SELVENEX\\GSMXMLOUTPath", true);
+            if (regVersion == null)
+            {
+                regVersion = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\\SydaVex\\SELVENEX", true);
+                regVersion.SetValue("GSMXMLOUTPath", @"C:\Tmaxml\XMLOUT\GSM");
+            }
+            // XMLArchive, XMLDrive and TMAparent get no defaults; if any is missing, ToString
+            // throws here.
+            GSMXMLOUTPath = regVersion.GetValue("GSMXMLOUTPath").ToString();
+            sXMLArchive = regVersion.GetValue("XMLArchive").ToString();
+            sXMLDrive = regVersion.GetValue("XMLDrive").ToString();
+            sTMAParent = regVersion.GetValue("TMAparent").ToString();
+            // Example: drive "D:" and parent "TMA" give "D:\TMA\", to which the archive folder
+            // name is appended.
+            sXMLPath = sXMLDrive + @"\" + sTMAParent + @"\";
+        }
+    }
+}
