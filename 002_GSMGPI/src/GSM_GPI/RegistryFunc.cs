@@ -18,6 +18,7 @@ namespace GSM_GPI
         public static string sXMLError = "";
         public static string sXMLPath = "";
         public static string GSMXMLOUTPath = "";
+        public static string sComPort = "";
 
         // Get XMLOUT Path
         public static void regOptions()
@@ -46,6 +47,13 @@ namespace GSM_GPI
             // Example: drive "D:" and parent "TMA" give "D:\TMA\", to which the archive folder
             // name is appended.
             sXMLPath = sXMLDrive + @"\" + sTMAParent + @"\";
+            // The GSM modem's serial port, COM1 when unset.
+            sComPort = regVersion.GetValue("ComPort", "COM1").ToString();
+            // The replies' XML folder keeps the parser's default when XMLIn is unset.
+            if (regVersion.GetValue("XMLIn") != null)
+            {
+                Parser.Parse.XMLInFolder = regVersion.GetValue("XMLIn").ToString();
+            }
         }
     }
 }

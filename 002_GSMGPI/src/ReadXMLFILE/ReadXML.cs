@@ -54,7 +54,7 @@ namespace ReadXMLFILE
             {
                 // Only the first file after sorting is handled per call, so each poll consumes at
                 // most one job.
-                FileNames[0] = FileInfos[0].ToString();
+                FileNames[0] = FileInfos[0].Name;
 
                 string strfileName;
 
