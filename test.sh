@@ -3,8 +3,8 @@
 set -u
 cd "$(dirname "$0")"
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe
-tests="002_GSMGPI/tests/bin/Debug/net48/GSMGPI.Tests.dll"
-for project in 002_GSMGPI/tests/GSMGPI.Tests.csproj; do
+tests="002_GSMGPI/tests/bin/Debug/net48/GSMGPI.Tests.dll 001_VALTAREN/tests/bin/Debug/net48/VALTAREN.Tests.dll"
+for project in 002_GSMGPI/tests/GSMGPI.Tests.csproj 001_VALTAREN/tests/VALTAREN.Tests.vbproj; do
     dotnet build "$project" -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 done
 passed=0

@@ -29,7 +29,7 @@ Public Class FileOps
         ' Only files(0) is handled per call, so the order set by clsCompareFileInfo decides which
         ' document goes next.
         Array.Sort(files, New clsCompareFileInfo)
-        sFileName = files(0).ToString
+        sFileName = files(0).Name
         If sFileName <> "." And sFileName <> ".." Then
             ' Mid is 1-based, so characters 5 to 7 of the name are the order type: "ABCD008x.xml"
             ' gives "008".

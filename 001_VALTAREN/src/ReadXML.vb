@@ -124,7 +124,7 @@ Public Class ReadXML
         End If
 
         ' Only one file is handled per call, so the comparer's order decides which job runs next.
-        strFile = files(0).ToString 'get 1st XMLL FILE in list
+        strFile = files(0).Name 'get 1st XMLL FILE in list
         Try
             If strFile <> "." And strFile <> ".." Then
                 ' Mid is 1-based, so this takes characters 5 to 7, e.g. "ABCD008x.xml" gives

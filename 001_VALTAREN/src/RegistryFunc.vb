@@ -20,6 +20,8 @@ Public Class RegistryFunc
     Public Shared sXMLDrive As String = ""
     Public Shared sTMAParent As String = ""
     Public Shared sXMLPath As String = ""
+    ' The folder VOIPXMLProcessor writes the phones' XML into.
+    Public Shared sXMLIn As String = "C:\Tmaxml\XMLIn"
 
     Public Shared SyslogPort As Integer
 
@@ -47,6 +49,7 @@ Public Class RegistryFunc
         sXMLArchive = regVersion.GetValue("XMLArchive")
         sXMLDrive = regVersion.GetValue("XMLDrive")
         sTMAParent = regVersion.GetValue("TMAparent")
+        sXMLIn = regVersion.GetValue("XMLIn", sXMLIn)
         ' For example, drive "D:" and parent "TMA" give "D:\TMA\"; the archive and error folder
         ' names are appended to this.
         sXMLPath = sXMLDrive + "\" + sTMAParent + "\"

@@ -2,7 +2,7 @@ using System;
 using System.IO;
 
 namespace CompareFile {
-    public class clsCompareFileInfo {
+    public class clsCompareFileInfo : System.Collections.IComparer {
      public int Compare(Object x, Object y) {  
         // Both arguments must be FileInfo; anything else throws InvalidCastException here.
         FileInfo fInfo1 = (FileInfo)x;
