@@ -1,6 +1,8 @@
 Imports System.Collections.Generic
 Imports System.IO
 Imports System.Linq
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Xml.Linq
 Imports VOIPPhoneLibrary
 Imports Xunit
@@ -156,5 +158,29 @@ Public Class ReadXMLTests
         reader.CheckforXMLFile()
         Assert.False(File.Exists(Path.Combine(sDir, "jobs", "JOBS011a.xml")))
         Assert.True(File.Exists(Path.Combine(sDir, "TMA", "Error", "JOBS011a.xml")))
+    End Sub
+
+    <Fact>
+    Public Sub JobConnectsToThePhoneAndWalksTheLogin()
+        Dim listener As New TcpListener(IPAddress.Loopback, 23)
+        listener.Start()
+        Try
+            File.WriteAllText(Path.Combine(sDir, "jobs", "ABCD008x.xml"), "<Job><ProcessType PTType=""3""/><Address>127.0.0.1</Address></Job>")
+            Dim reader As New ReadXML
+            reader.CheckforXMLFile()
+            Assert.True(File.Exists(Path.Combine(sDir, "TMA", "Archive", "ABCD008x.xml")))
+            Using phone As TcpClient = listener.AcceptTcpClient()
+                phone.ReceiveTimeout = 5000
+                Dim phoneIn As New StreamReader(phone.GetStream())
+                Dim phoneOut As New StreamWriter(phone.GetStream()) With {.AutoFlush = True}
+                phoneOut.Write(vbCrLf & "login: ")
+                Assert.Equal("service", phoneIn.ReadLine())
+                phoneOut.Write(vbCrLf & "Password: ")
+                Assert.Equal(DataParse.strPassword, phoneIn.ReadLine())
+                Assert.True(SocketClient.bolSocketConnected)
+            End Using
+        Finally
+            listener.Stop()
+        End Try
     End Sub
 End Class
