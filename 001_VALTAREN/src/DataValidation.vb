@@ -459,7 +459,8 @@ Public Class DataValidation
                         End If
                     Case "DST STARTTIME", "DST ENDTIME"
                         ' SentDSTStartTime takes either 1:12:00 (1 hour+12minutes) or 1 (1hour) as parameter
-                        ' Therefore, we are separating only values representing hours
+                        ' Therefore, we are separating only values representing hours; an hour alone, such as 1, is read as 1:00
+                        If sValue.IndexOf(":") < 0 Then sValue = sValue & ":00"
                         iSplitPosition = sValue.IndexOf(":")
                         sValue = sValue.Substring(0, iSplitPosition + 3)
                         ' The value is checked to make sure it is a valid time
@@ -670,8 +671,9 @@ Public Class DataValidation
                             ' Error message is generated if validation fails
                             If bFunctionResult = False Then
                                 CreateError("Failed to Validate " & sElementName & " " & sValue, "500")
-                            Else
-                                ' The parameter is added to VoiPPhone.xml
+                                Exit For
+                            ElseIf iSplitLoopIndex = arraySplit.GetUpperBound(0) Then
+                                ' The parameter is added to VoiPPhone.xml once every cause in the list is valid
                                 CreateXML.DialPlanConfiguration.FailOverCauses = sValue
                             End If
                         Next
@@ -729,11 +731,11 @@ Public Class DataValidation
                                 Case "WEB"
                                     CreateXML.IPConfiguration.Web = sValue
                                 Case Else
-                                    CreateXML.IPConfiguration.TelnetPort = sValue
+                                    CreateXML.IPConfiguration.Telnet = sValue
 
                             End Select
                         End If
-                    Case "MASK", "GATEWAY", "DNS1:", "DNS2:", "Address:", "Netmask:", "Gateway:", "DNS1", "DNS2"
+                    Case "ADDRESS", "MASK", "GATEWAY", "DNS1:", "DNS2:", "Address:", "Netmask:", "Gateway:", "DNS1", "DNS2"
                         ' The generic data type validation function is called for the parameter
                         bFunctionResult = IsValidData(sValue, sSection, 15, 0, "Char")
                         ' Error message is generated if validation fails
@@ -1714,8 +1716,8 @@ Public Class DataValidation
                     IsValidData = True
 
                 Case "Integer"
-                    ' The value is checked if it contains a number
-                    If IsNumeric(sValue) = False Then
+                    ' The value is checked if it contains a number within its limits
+                    If IsNumeric(sValue) = False OrElse CDbl(sValue) > iUpperLimit OrElse CDbl(sValue) < iLowerLimit Then
                         IsValidData = False
                         Exit Function
                     End If

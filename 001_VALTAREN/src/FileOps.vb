@@ -26,6 +26,7 @@ Public Class FileOps
         MyDir = New DirectoryInfo(RegistryFunc.VOIPXMLOUTPath)
 
         files = MyDir.GetFiles("*.xml")
+        If files.Length = 0 Then Exit Sub
         ' Only files(0) is handled per call, so the order set by clsCompareFileInfo decides which
         ' document goes next.
         Array.Sort(files, New clsCompareFileInfo)
@@ -53,7 +54,7 @@ Public Class FileOps
             Kill(Source)
 
         Catch ex As Exception
-            Call CreateError("Move file ", ex.Message)
+            Call CreateError("Move file " & ex.Message, "13000")
         End Try
 
     End Sub

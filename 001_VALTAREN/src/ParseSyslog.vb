@@ -66,13 +66,12 @@ Public Class ParseSyslog
         If context.IndexOf("alarm:") > 0 Or context.IndexOf("cdr:") > 0 Or context.IndexOf("/") > 0 Then
 
 
-            ' If there is no "/", intHostIP is -1 and Mid(context, -1, 1) below throws
-            ' ArgumentException. This happens before the Try, so the exception reaches the caller.
+            ' If there is no "/", intHostIP is -1 and the loops below do not run.
             intHostIP = context.IndexOf("/")
             I1 = context.IndexOf("cdr:")
             'move pass hosthip
             I = intHostIP
-            Do While I <= 60
+            Do While I >= 1 And I <= 60
 
                 str = Mid(context, I, 1)
                 If str.Length = 0 Then Exit Do
@@ -162,12 +161,12 @@ Public Class ParseSyslog
                             RaiseEvent onDataArrival("Unit serial number " & strMacAddress & vbNewLine)
                     End Select
                 Next I
-                ' The alarm path wins whenever "alarm:" or any "[" appears after index 0.
-                ' ParseCallLog runs only when neither does.
+                ' A call log ("cdr:") goes to ParseCallLog, even inside "[...]"; otherwise the alarm
+                ' path takes any line with "alarm:" or "[" after index 0.
                 i = context.IndexOf("alarm:")
                 I1 = context.IndexOf("cdr:")
                 X = context.IndexOf("[")
-                If i > 0 Or X > 0 Then
+                If I1 < 1 And (i > 0 Or X > 0) Then
                     ParseHostName(context)
 
                 ElseIf I1 > 0 Then
@@ -376,7 +375,7 @@ Public Class ParseSyslog
                         If bolValidate = False Then
                             CreateError("Failed to Validate CDR " & strCDR, "500")
                         Else
-                            CreateXML.CallLogNotification.CDRSequence = strCDR
+                            CreateXML.CallLogNotification.CDRSequence = strTime
                         End If
                         RaiseEvent onDataArrival("CDR Sequence  " & strTime & vbCr & vbLf)
 
@@ -406,7 +405,7 @@ Public Class ParseSyslog
                 Try
                     strCDR = arrList(i)
                     strValue = strCDR
-                    bolValidate = DataValidation.IsValidData(strTime, "Syslog", 4294967295, 0, "Integer")
+                    bolValidate = DataValidation.IsValidData(strCDR, "Syslog", 4294967295, 0, "Integer")
                     If bolValidate = False Then
                         CreateError("Failed to Validate Duration " & strCDR, "500")
                     Else

@@ -134,7 +134,8 @@ Public Class ReadXML
                     XMLReadFile(strFile)
                     Thread.Sleep(250) 'if we read too many files at once - os crashes.
                     'add this in so we do not hammer the os.
-                    MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLArchive + "\" + strFile)
+                    ' A PTType 99 job is already deleted by XMLReadFile.
+                    If System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath + "\" + strFile) Then MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLArchive + "\" + strFile)
                 ElseIf System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath + "\" + strFile) Then
 
                     MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLError + "\" + strFile)

@@ -97,12 +97,28 @@ Public Class DataParseTests
         Dim validation As New DataValidation
         validation.CheckData("SAMPLE G711", "30", "AUDIO")
         validation.CheckData("SAMPLE G729", "20", "AUDIO")
+        validation.CheckData("DST STARTMONTH", "13", "CLOCK")
         validation.WriteData()
         Dim xPhone As XElement = WrittenXML().Single()
-        Assert.Equal({"500"}, Results(xPhone))
+        Assert.Equal({"500", "500"}, Results(xPhone))
         Assert.Equal("Failed to Validate SAMPLE G711 30", xPhone.Element("EventProperties").Element("ProcessResult").Attribute("PRDescription").Value)
         Assert.Equal("20", xPhone.Element("AudioConfiguration").Element("SampleG729").Value)
         Assert.Null(xPhone.Element("AudioConfiguration").Element("SampleG711"))
+        Assert.Null(xPhone.Element("ClockConfiguration"))
+    End Sub
+
+    <Fact>
+    Public Sub ClockAndIPValuesLandInTheirOwnFields()
+        Dim validation As New DataValidation
+        validation.CheckData("DST STARTTIME", "2", "CLOCK")
+        validation.CheckData("ADDRESS", "192.168.1.20", "IP")
+        validation.CheckData("TELNETPORT", "23", "IP")
+        validation.CheckData("TELNET", "ON", "IP")
+        validation.WriteData()
+        Dim xPhone As XElement = WrittenXML().Single()
+        Assert.Empty(Results(xPhone))
+        Assert.Equal("2:00", xPhone.Element("ClockConfiguration").Element("DSTStartTime").Value)
+        Assert.Equal({"192.168.1.20", "ON", "23"}, {"Address", "Telnet", "TelnetPort"}.Select(Function(s) xPhone.Element("IPConfiguration").Element(s).Value))
     End Sub
 End Class
 
@@ -146,6 +162,16 @@ Public Class ParseSyslogTests
         Assert.Equal("1001", xRow.Element("CallingParty").Value)
         Assert.Equal("10.44.64.139", xPhone.Element("IPConfiguration").Element("Address").Value)
     End Sub
+
+    <Fact>
+    Public Sub CallRecordInBracketsOrWithoutSlashGivesCallLogNotification()
+        Dim parse As New ParseSyslog
+        parse.ParseSysLog("Wed May 18 09:22:52 2011 Local0.Info 10.44.64.138 [cdr:27145,7225,1920,21/09/2011 13:35:06,21/09/2011 13:35:10,21/09/2011 14:07:12,16]")
+        parse.ParseSysLog("May 18 09:22:52 phone1 0030-9030-E0D4 cdr:27146,7226,60,,,,16")
+        Dim xPhones() As XElement = WrittenXML()
+        Assert.Equal({"7225", "7226"}, xPhones.Select(Function(x) x.Element("CallLogNotification").Element("Row").Element("NumberCalled").Value))
+        Assert.All(xPhones, Sub(x) Assert.Null(x.Element("AlarmNotification")))
+    End Sub
 End Class
 
 Public Class ReadXMLTests
@@ -158,6 +184,13 @@ Public Class ReadXMLTests
         reader.CheckforXMLFile()
         Assert.False(File.Exists(Path.Combine(sDir, "jobs", "JOBS011a.xml")))
         Assert.True(File.Exists(Path.Combine(sDir, "TMA", "Error", "JOBS011a.xml")))
+    End Sub
+
+    <Fact>
+    Public Sub EmptyJobFolderIsNoError()
+        Dim ops As New FileOps
+        ops.CheckforXMLFile()
+        Assert.Empty(Directory.GetFiles(sDir, "*", SearchOption.AllDirectories))
     End Sub
 
     <Fact>

@@ -131,7 +131,7 @@ Namespace Global.VOIPPhoneLibrary
     End Class
 
     Public Class IPConfiguration
-        Public DHCP, Address, Mask, Gateway, DNS1, DNS2, LocalDomain, Stun, Web, WebPort, TelnetPort As String
+        Public DHCP, Address, Mask, Gateway, DNS1, DNS2, LocalDomain, Stun, Web, WebPort, Telnet, TelnetPort As String
         Public SysLog1, SysLog1Port, SysLog2, SysLog2Port, SysLogFacility, SysLogSeverity As String
     End Class
 
