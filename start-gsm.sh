@@ -5,7 +5,7 @@ cd "$(dirname "$0")"
 .ci/install
 dotnet build 002_GSMGPI/src/GSM_GPI/GSM_GPI.csproj -nologo -v q
 root=${GSM_ROOT:-/tmp/gsmgpi}
-mkdir -p "$root/jobs" "$root/TMA/Archive" "$root/XMLIn" "$root/inbox"
+mkdir -p "$root/jobs" "$root/TMA/Archive" "$root/TMA/Error" "$root/XMLIn" "$root/inbox"
 # regOptions reads the folders from the subkey GSMXMLOUTPath when it is there.
 reg=~/.mono/registry/CurrentUser/software/sydavex/selvenex/gsmxmloutpath
 mkdir -p "$reg"
@@ -15,6 +15,7 @@ cat > "$reg/values.xml" <<XML
 <value name="XMLDrive" type="string">$root</value>
 <value name="TMAparent" type="string">TMA</value>
 <value name="XMLArchive" type="string">Archive</value>
+<value name="XMLError" type="string">Error</value>
 <value name="XMLIn" type="string">$root/XMLIn</value>
 <value name="ComPort" type="string">$root/modem</value>
 </values>

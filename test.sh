@@ -9,8 +9,9 @@ for project in 002_GSMGPI/tests/GSMGPI.Tests.csproj 001_VALTAREN/tests/VALTAREN.
 done
 passed=0
 failed=0
+# The tests write the registry: Mono keeps it under HOME, so they get a HOME of their own.
 for dll in $tests; do
-    out=$(MONO_IOMAP=all mono "$runner" "$dll" -parallel none 2>&1)
+    out=$(HOME=$(mktemp -d) MONO_IOMAP=all mono "$runner" "$dll" -parallel none 2>&1)
     echo "$out"
     summary=$(echo "$out" | grep -oE "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" | tail -1)
     if [ -z "$summary" ]; then

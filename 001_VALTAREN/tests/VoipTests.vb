@@ -108,6 +108,18 @@ Public Class DataParseTests
     End Sub
 
     <Fact>
+    Public Sub EveryFailedValueKeepsItsRow()
+        Dim validation As New DataValidation
+        For iMonth As Integer = 13 To 34
+            validation.CheckData("DST STARTMONTH", CStr(iMonth), "CLOCK")
+        Next
+        validation.WriteData()
+        Dim xEvent As XElement = WrittenXML().Single().Element("EventProperties")
+        Assert.Equal(22, xEvent.Elements("ProcessType").Count())
+        Assert.Equal(Enumerable.Range(13, 22).Select(Function(i) "Failed to Validate DST STARTMONTH " & i), xEvent.Elements("ProcessResult").Select(Function(x) x.Attribute("PRDescription").Value))
+    End Sub
+
+    <Fact>
     Public Sub ClockAndIPValuesLandInTheirOwnFields()
         Dim validation As New DataValidation
         validation.CheckData("DST STARTTIME", "2", "CLOCK")

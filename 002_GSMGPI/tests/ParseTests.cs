@@ -24,10 +24,10 @@ namespace GSMGPI.Tests
             Directory.Delete(dir, true);
         }
 
-        XElement[] Reply(string text)
+        XElement[] Reply(string text, string stamp = "12/31/2009 3:30:00 PM")
         {
             Parse parse = new Parse();
-            parse.SSMCTimeStamp("12/31/2009 3:30:00 PM", "+447700900123");
+            parse.SSMCTimeStamp(stamp, "+447700900123");
             parse.TXTStringSplit(text);
             return Directory.GetFiles(dir).OrderBy(f => f).Select(f => XDocument.Load(f).Root).ToArray();
         }
@@ -45,6 +45,7 @@ namespace GSMGPI.Tests
             Assert.Equal("447700900123", (string)x.Element("Sender"));
             Assert.Equal("12/31/2009", (string)x.Element("EventDate"));
             Assert.Equal("3:30:00 PM", (string)x.Element("EventTime"));
+            Assert.Equal("15:30:00", (string)Reply("OK", "12/31/2009 15:30:00").Last().Element("EventTime"));
             XElement status = x.Element("Status0");
             Assert.Equal("20", (string)status.Element("Signal"));
             Assert.Equal("No", (string)status.Element("Fault"));
@@ -54,7 +55,7 @@ namespace GSMGPI.Tests
         [Fact]
         public void CallLogWritesEachCall()
         {
-            XElement x = Reply("2,0912311530A07700900123T12305,U=T15").Single();
+            XElement x = Reply("2,0912311530A07700900123T12305,U=T15,").Single();
             Assert.Equal("70", PTType(x));
             XElement[] calls = x.Elements("CallLog").ToArray();
             Assert.Equal(2, calls.Length);

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using GSM_GPI;
 using ReadXMLFILE;
 using Xunit;
@@ -16,9 +17,11 @@ namespace GSMGPI.Tests
         {
             Directory.CreateDirectory(Path.Combine(dir, "jobs"));
             Directory.CreateDirectory(Path.Combine(dir, "TMA", "Archive"));
+            Directory.CreateDirectory(Path.Combine(dir, "TMA", "Error"));
             RegistryFunc.GSMXMLOUTPath = Path.Combine(dir, "jobs");
             RegistryFunc.sXMLPath = Path.Combine(dir, "TMA") + "/";
             RegistryFunc.sXMLArchive = "Archive";
+            RegistryFunc.sXMLError = "Error";
             Parser.Parse.XMLInFolder = dir;
             readXML.GetSMS += (sender, e) => bolSMSRaised = true;
         }
@@ -50,15 +53,25 @@ namespace GSMGPI.Tests
             Assert.Equal("PNUM0=0123,3=0456", readXML.strPnum);
             Assert.False(File.Exists(strPath));
             Assert.True(File.Exists(Path.Combine(dir, "TMA", "Archive", "JOBS011a.xml")));
+
+            File.WriteAllText(Path.Combine(dir, "jobs", "JOBS011b.xml"), "<GSMJob><ProcessType PTType=\"3\" /><DialDelay>6</DialDelay></GSMJob>");
+            readXML.CheckforXMLFile();
+            Assert.Equal("", readXML.strPhoneNum);
+            Assert.Equal("cfg1=6;;;;", readXML.strCFG_Parm);
         }
 
         [Fact]
-        public void FileWithout011IsLeftAlone()
+        public void FilesWithout011MoveToErrorFolderAheadOfTheNextJob()
         {
-            string strPath = Job("JOBS008a.xml");
+            File.SetLastWriteTime(Job("JOBS008a.xml"), DateTime.Now.AddMinutes(-2));
+            File.SetLastWriteTime(Job("a.xml"), DateTime.Now.AddMinutes(-1));
+            Job("JOBS011a.xml");
+            readXML.CheckforXMLFile();
             readXML.CheckforXMLFile();
             Assert.False(bolSMSRaised);
-            Assert.True(File.Exists(strPath));
+            Assert.Equal(new[] { "JOBS008a.xml", "a.xml" }, Directory.GetFiles(Path.Combine(dir, "TMA", "Error")).Select(Path.GetFileName).OrderBy(s => s, StringComparer.Ordinal));
+            readXML.CheckforXMLFile();
+            Assert.True(bolSMSRaised);
         }
     }
 }

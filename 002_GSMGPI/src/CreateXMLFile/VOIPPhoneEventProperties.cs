@@ -37,7 +37,7 @@ namespace CreateXMLFile
                 int rIdx = 0;
                 // A row counts as vacant when column 0 is null or empty, so adding an empty PTType
                 // leaves that row free for the next Add.
-                for (int i = 0; i <= 20; i++)
+                for (int i = 0; i < ProcessTypeArray.GetLength(0); i++)
                 {
                     if (string.IsNullOrEmpty(ProcessTypeArray[i, 0]))
                     {
@@ -83,7 +83,7 @@ namespace CreateXMLFile
             {
                 // Find vacant record index
                 int rIdx = 0;
-                for (int i = 0; i <= 20; i++)
+                for (int i = 0; i < ProcessResultArray.GetLength(0); i++)
                 {
                     // Vacancy depends only on PRResult, so a row with an empty result can be taken
                     // by a later Add.

@@ -30,20 +30,22 @@ namespace GSM_GPI
                 regVersion = Registry.CurrentUser.CreateSubKey(@"SOFTWARE\\SydaVex\\SELVENEX");
                 regVersion.SetValue("GSMXMLOUTPath", @"C:\Tmaxml\XMLOUT\GSM");
             }
+            regVersion.Close();
             // This opens a subkey named after the value; if it is absent the product key itself is
-            // used.
+            // used, and gets the export path default only where it has none.
             regVersion = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\\SydaVex\\SELVENEX\\GSMXMLOUTPath", true);
             if (regVersion == null)
             {
                 regVersion = Registry.CurrentUser.OpenSubKey(@"SOFTWARE\\SydaVex\\SELVENEX", true);
-                regVersion.SetValue("GSMXMLOUTPath", @"C:\Tmaxml\XMLOUT\GSM");
+                if (regVersion.GetValue("GSMXMLOUTPath") == null)
+                    regVersion.SetValue("GSMXMLOUTPath", @"C:\Tmaxml\XMLOUT\GSM");
             }
-            // XMLArchive, XMLDrive and TMAparent get no defaults; if any is missing, ToString
-            // throws here.
+            // XMLArchive, XMLError, XMLDrive and TMAparent are empty when unset.
             GSMXMLOUTPath = regVersion.GetValue("GSMXMLOUTPath").ToString();
-            sXMLArchive = regVersion.GetValue("XMLArchive").ToString();
-            sXMLDrive = regVersion.GetValue("XMLDrive").ToString();
-            sTMAParent = regVersion.GetValue("TMAparent").ToString();
+            sXMLArchive = regVersion.GetValue("XMLArchive", "").ToString();
+            sXMLError = regVersion.GetValue("XMLError", "").ToString();
+            sXMLDrive = regVersion.GetValue("XMLDrive", "").ToString();
+            sTMAParent = regVersion.GetValue("TMAparent", "").ToString();
             // Example: drive "D:" and parent "TMA" give "D:\TMA\", to which the archive folder
             // name is appended.
             sXMLPath = sXMLDrive + @"\" + sTMAParent + @"\";

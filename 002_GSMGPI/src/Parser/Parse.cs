@@ -145,7 +145,7 @@ namespace Parser
                 {
                     Status(s, intI, text);
                 }
-                else if (intCallLogCount > 0)
+                else if (intCallLogCount > 0 && s.Length > 0)
                 {
                     CallLog(s, intI, text);
                 }
@@ -458,9 +458,9 @@ namespace Parser
         }
 
         /// <summary>
-        /// The timestamp must contain at least three space-separated parts, or words[2] throws
-        /// IndexOutOfRangeException. For example, "12/31/2009 3:30:00 PM" gives the date
-        /// "12/31/2009" and the time "3:30:00 PM". For a 24-hour stamp, the third part is dropped.
+        /// The timestamp holds the date and the time, separated by spaces. For example,
+        /// "12/31/2009 3:30:00 PM" gives the date "12/31/2009" and the time "3:30:00 PM", and
+        /// "12/31/2009 15:30:00" the time "15:30:00".
         /// </summary>
         public void SSMCTimeStamp(string TimeStamp, string OriginatingNumber)
         {
@@ -479,7 +479,7 @@ namespace Parser
             char[] charSeparators = new char[] { ' ' };
             words = dString.Split(charSeparators);
             BuildXML.EventDate = words[0];
-            if ((words[2] == "AM") || (words[2] == "PM"))
+            if ((words.Length > 2) && ((words[2] == "AM") || (words[2] == "PM")))
             {
                 BuildXML.EventTime = words[1] + " " + words[2];
             }

@@ -61,9 +61,10 @@ namespace ReadXMLFILE
                 try
                 {
                     strfileName = FileNames[0];
-                    // Only names whose characters 4 to 6 read "011" are processed; a name shorter
-                    // than seven characters makes Substring throw, which the catch below logs.
-                    if ((strfileName != ".") & (strfileName != "..") && (strfileName.Substring(4,3) == "011"))
+                    // Only names whose characters 4 to 6 read "011" are processed; any other file,
+                    // a name shorter than seven characters too, goes to the error folder so that it
+                    // does not hold up the jobs after it.
+                    if ((strfileName != ".") & (strfileName != "..") && strfileName.Length >= 7 && (strfileName.Substring(4,3) == "011"))
                     {
                         XMLReadFile(strfileName);
                         // Short pause after reading before the file is moved or deleted.
@@ -83,6 +84,10 @@ namespace ReadXMLFILE
 
 
 
+                    }
+                    else
+                    {
+                        MovePhoneDoc(GSM_GPI.RegistryFunc.GSMXMLOUTPath + "\\" + strfileName, GSM_GPI.RegistryFunc.sXMLPath + GSM_GPI.RegistryFunc.sXMLError + "\\" + strfileName);
                     }
                 }
                 catch (Exception ex)
@@ -143,6 +148,8 @@ namespace ReadXMLFILE
 
             strCFG_Parm = "";
             strPnum = "";
+            // Nothing of an earlier file is sent again with this one.
+            strPhoneNum = strPinCode = strSendCommand = strLTIME = strSTIME = strRCODE = strRLYDUR = "";
             // The first configuration value gets the "cfg" prefix; later ones carry only their
             // index.
             bool strCFGfirstpass = false;
@@ -303,8 +310,8 @@ namespace ReadXMLFILE
                     {
 
                         strCFG_Parm = strCFG_Parm.Substring(0, intlength - 1);
-                        // The LTIME, STIME, RCODE and RLYDUR strings are fields kept from earlier
-                        // files when the current file lacks those elements.
+                        // The LTIME, STIME, RCODE and RLYDUR strings are empty when the file lacks
+                        // those elements.
                         strCFG_Parm = strCFG_Parm + ";" + strLTIME + ";" + strSTIME + ";" + strRCODE + ";" + strRLYDUR;
                     }
 
