@@ -22,7 +22,6 @@ namespace Parser
 
         public string AppVersion;
 
-        string strResult;
         /// <summary>
         /// strValue, sender and strElementName are static, so every Parse instance shares them.
         /// </summary>
@@ -100,7 +99,6 @@ namespace Parser
         public void TXTStringSplit( String text)
         {
             Char[] delimiterChars = { ',',  ';', '\n' };
-            CultureInfo culture = CultureInfo.CreateSpecificCulture(CultureInfo.CurrentCulture.IetfLanguageTag);
 
             // The row counts set how many tokens each message type can hold. A token past the last
             // row throws IndexOutOfRangeException, which is caught and reported as an error.
@@ -135,13 +133,9 @@ namespace Parser
             foreach (var s in words)
             {
                 intI = intI + 1;
-                strResult = "";
-
-                strResult = s;                
-                string findWord = "STAT";
                 // This tests the whole text, not the token, so every token of a STAT message goes
                 // to Status.
-                if (text.StartsWith(findWord))                                    
+                if (text.StartsWith("STAT"))                                    
                 {
                     Status(s, intI, text);
                 }
@@ -154,11 +148,10 @@ namespace Parser
                     try
                     {
                         // analyse first 3 chars of the data
-                        int a = s.Length;
                         // Tokens of one or two characters do not change WordName, except an exact
                         // "OK". A shorter token therefore keeps the three-letter prefix of an
                         // earlier token.
-                        switch (a)
+                        switch (s.Length)
                         {
                             case 0:  // OK response
                                 break;
@@ -219,7 +212,7 @@ namespace Parser
                             {
                                 BuildXML.strConfigResponse = strValue;
 
-                                strProcessType = "3";
+                                strProcessType = ProcessTypePTType;
                                 
                             }
                             else
@@ -307,7 +300,7 @@ namespace Parser
                             }
 
                             // Re-Define ProcessType as Config
-                            strProcessType = "3";
+                            strProcessType = ProcessTypePTType;
 
                         }
                     }
@@ -469,15 +462,11 @@ namespace Parser
             sender = sender.Replace("+", "");
             BuildXML.SetSender(sender);
 
-            // CultureInfo looks at the international time 
-            var culture = CultureInfo.CurrentCulture.Name;
-            String dString;
             // Writes the date from mobile phone into the XML
-            dString = TimeStamp;
             string[] words;
             //  Split the datestring on spaces.
             char[] charSeparators = new char[] { ' ' };
-            words = dString.Split(charSeparators);
+            words = TimeStamp.Split(charSeparators);
             BuildXML.EventDate = words[0];
             if ((words.Length > 2) && ((words[2] == "AM") || (words[2] == "PM")))
             {
@@ -620,13 +609,13 @@ namespace Parser
                 s = s.Substring(IndexL + 1, s.Length - IndexL - 1);
             }
 
-            Int32 Weird = s.IndexOf(":");
-            strValue = s.Substring(Weird + 1, s.Length - Weird - 1);
-            if (Weird >= 1)
+            Int32 IndexColon = s.IndexOf(":");
+            strValue = s.Substring(IndexColon + 1, s.Length - IndexColon - 1);
+            if (IndexColon >= 1)
             {
                 try
                 {
-                    strElementName = s.Substring(0, Weird);
+                    strElementName = s.Substring(0, IndexColon);
                     // Slashes in values are replaced by underscores.
                     strValue = strValue.Replace("/", "_");
                 }
@@ -822,8 +811,6 @@ namespace Parser
         /// </summary>
         void CallLog(string s, int intI, string text)
         {
-            CultureInfo culture = CultureInfo.CreateSpecificCulture(CultureInfo.CurrentCulture.IetfLanguageTag);
-
             if (intI == 1)
             {
                 // Initial values CallLogs: Creates global variables and assigns 
@@ -1058,14 +1045,14 @@ namespace Parser
         void ClearCallLog()
         {
             // The arrays must match strCallLogNum, and they are rebuilt each time token 1 is read.
-            var A = BuildXML.strCallLogNum;
-            BuildXML.CallTime = new string[A];
-            BuildXML.CallDate = new string[A];
-            BuildXML.OutCome = new string[A];
-            BuildXML.CallType = new string[A];
-            BuildXML.CallPhoneNumber = new string[A];
-            BuildXML.Duration = new string[A];
-            BuildXML.TimeToOutCome = new string[A];
+            var intCalls = BuildXML.strCallLogNum;
+            BuildXML.CallTime = new string[intCalls];
+            BuildXML.CallDate = new string[intCalls];
+            BuildXML.OutCome = new string[intCalls];
+            BuildXML.CallType = new string[intCalls];
+            BuildXML.CallPhoneNumber = new string[intCalls];
+            BuildXML.Duration = new string[intCalls];
+            BuildXML.TimeToOutCome = new string[intCalls];
         }
 
         /// <summary>
