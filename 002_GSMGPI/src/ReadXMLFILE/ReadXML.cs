@@ -64,7 +64,7 @@ namespace ReadXMLFILE
                     // Only names whose characters 4 to 6 read "011" are processed; any other file,
                     // a name shorter than seven characters too, goes to the error folder so that it
                     // does not hold up the jobs after it.
-                    if ((strfileName != ".") & (strfileName != "..") && strfileName.Length >= 7 && (strfileName.Substring(4,3) == "011"))
+                    if ((strfileName != ".") & (strfileName != "..") && strfileName.Length >= 7 && (strfileName.Substring(4,3) == Parser.Parse.PHONETYPE))
                     {
                         XMLReadFile(strfileName);
                         // Short pause after reading before the file is moved or deleted.
@@ -79,7 +79,7 @@ namespace ReadXMLFILE
                         }
                         else
                         {
-                            MovePhoneDoc(GSM_GPI.RegistryFunc.GSMXMLOUTPath.ToString() + "\\" + strfileName, GSM_GPI.RegistryFunc.sXMLPath + GSM_GPI.RegistryFunc.sXMLArchive + "\\" + strfileName);
+                            MovePhoneDoc(GSM_GPI.RegistryFunc.GSMXMLOUTPath + "\\" + strfileName, GSM_GPI.RegistryFunc.sXMLPath + GSM_GPI.RegistryFunc.sXMLArchive + "\\" + strfileName);
                         }
 
 
@@ -92,8 +92,7 @@ namespace ReadXMLFILE
                 }
                 catch (Exception ex)
                 {
-                    Exception ex1 = ex;
-                    ParseError.CreateError(ex1.ToString(), "Check for XML");
+                    ParseError.CreateError(ex.ToString(), "Check for XML");
                 }
 
             }
@@ -199,19 +198,19 @@ namespace ReadXMLFILE
                                 // Read moves to the text node; an empty element leaves the next
                                 // node's value here instead.
                                 if (reader.Read())
-                                    strPhoneNum = Convert.ToString(reader.Value).Trim();
+                                    strPhoneNum = reader.Value.Trim();
                             }
                             if (reader.Name == "PinCode")
                             {
                                 if (reader.Read())
-                                    strPinCode = Convert.ToString(reader.Value).Trim();
+                                    strPinCode = reader.Value.Trim();
 
                             }
 
                             if (reader.Name == "SendCommand")
                             {
                                 if (reader.Read())
-                                    strSendCommand = Convert.ToString(reader.Value).Trim();
+                                    strSendCommand = reader.Value.Trim();
                             }
 
                             for (int intCnt = 0; intCnt < (CFG.Length); intCnt++)
@@ -227,12 +226,12 @@ namespace ReadXMLFILE
                                             {
                                                 // Example: DialDelay=5 then SMSEnable=1 builds
                                                 // "cfg1=5,10=1,".
-                                                strCFG_Parm = "" + strCFG_Parm + "cfg" + intCnt + "=" + reader.Value.Trim() + ",";
+                                                strCFG_Parm = strCFG_Parm + "cfg" + intCnt + "=" + reader.Value.Trim() + ",";
                                                 strCFGfirstpass = true;
                                             }
                                             else
                                             {
-                                                strCFG_Parm = "" + strCFG_Parm + intCnt + "=" + reader.Value.Trim() + ",";
+                                                strCFG_Parm = strCFG_Parm + intCnt + "=" + reader.Value.Trim() + ",";
                                             }
                                         }
 
@@ -244,7 +243,7 @@ namespace ReadXMLFILE
                             {
                                
                                     if (reader.Read())
-                                        strLTIME = "LTIME=" + Convert.ToString(reader.Value).Trim();                                
+                                        strLTIME = "LTIME=" + reader.Value.Trim();                                
                             }
 
                             if (reader.Name == "STime")
@@ -252,21 +251,21 @@ namespace ReadXMLFILE
 
 
                                 if (reader.Read())
-                                    strSTIME = "STIME=" + Convert.ToString(reader.Value).Trim();
+                                    strSTIME = "STIME=" + reader.Value.Trim();
                             }
 
                             if (reader.Name == "RCODE")
                             {
 
                                 if (reader.Read())
-                                    strRCODE = "RCODE=" + Convert.ToString(reader.Value).Trim();
+                                    strRCODE = "RCODE=" + reader.Value.Trim();
                             }
 
                             if (reader.Name == "RLYDUR")
                             {
 
                                 if (reader.Read())
-                                    strRLYDUR = "RLYDUR=" + Convert.ToString(reader.Value).Trim();
+                                    strRLYDUR = "RLYDUR=" + reader.Value.Trim();
                             }
 
                             if (reader.Name == "Memory")
@@ -322,8 +321,7 @@ namespace ReadXMLFILE
             }
             catch (Exception ex)
             {
-                Exception ex1 = ex;
-                ParseError.CreateError(ex1.ToString(), "1056");
+                ParseError.CreateError(ex.ToString(), "1056");
             }//try
 
 
