@@ -6,7 +6,7 @@ Imports System.ComponentModel
 Imports System.Threading
 Imports System.Data
 Imports System.Text.ASCIIEncoding
-Imports VoipPhoneLibrary
+Imports VOIPPhoneLibrary
 Imports System.IO
 
 Public Class DataParse
@@ -40,16 +40,12 @@ Public Class DataParse
     ''' </summary>
     Public Sub ParseSocketData(ByVal data As String)
 
-        Dim intStartTelnet As Integer = 0
-        Dim strSeperator As String = ""
-        Dim strRemain As String = ""
         Dim strSection As String = ""
 
         intStart = 0
         Try
 
             If data.IndexOf("CONFIGACTIVATOR") > 0 And data.IndexOf("Board type") > 20 Then '1 
-                Dim indexFilePath As Integer = 0
                 Dim intBoardtype As Integer = data.IndexOf("Board type")
                 Const iMap As Integer = 1
                 strSection = "WELCOME"
@@ -148,7 +144,6 @@ Public Class DataParse
                 strSplitdata = data.Substring(intDomain)
                 Dim intEnd As Integer = strSplitdata.IndexOf("[")
                 strSplitdata = strSplitdata.Substring(0, intEnd - 1)
-                Dim strSplitNewLine As String = "\n"
                 ' CChar keeps only the first character of NewLine, so the text is split on CR and
                 ' any LF stays at the start of the next element.
                 Dim strArray() As String = strSplitdata.Split(CChar(Environment.NewLine))
@@ -293,34 +288,34 @@ Public Class DataParse
     Private Sub Parsedata(ByVal Data As String, ByVal iIndex As Integer, ByVal sSeperator As String, ByVal iMap As Integer, ByVal sSection As String)
         Dim line As String = ""
         Dim p As Integer = 0
-        Dim worduhuh As String = ""
+        Dim sCharacter As String = ""
         Try
             Dim length As Integer = Len(Data)
             For p = iIndex + 1 To length
 
                 If p > 0 Then
-                    worduhuh = Mid(Data, p, Len(Data))
+                    sCharacter = Mid(Data, p, Len(Data))
                 Else
                     Exit Sub
                 End If
 
 
-                Select Case Asc(worduhuh) 'convert to number
+                Select Case Asc(sCharacter) 'convert to number
                     Case 13 ' CR
 
                         ' Skips a run of CR/LF. It steps p back one so that Next p lands on the
                         ' first character after the break. For "A=1" CR LF "B=2" CR, the CR at 4
                         ' and LF at 5 are skipped, p is set to 5, and the next pass reads "B" at
                         ' 6.
-                        While (Asc(worduhuh) = 10 Or Asc(worduhuh) = 13)
+                        While (Asc(sCharacter) = 10 Or Asc(sCharacter) = 13)
 
-                            worduhuh = Mid(Data, p, 1)
+                            sCharacter = Mid(Data, p, 1)
 
-                            If worduhuh.Length = 0 Then
+                            If sCharacter.Length = 0 Then
                                 Exit While
                             End If
 
-                            If Not (Asc(worduhuh) = 10) And Not (Asc(worduhuh) = 13) Then
+                            If Not (Asc(sCharacter) = 10) And Not (Asc(sCharacter) = 13) Then
                                 p = p - 1
                                 Exit While
                             End If
@@ -342,15 +337,13 @@ Public Class DataParse
     End Sub
 
     ''' <summary>
-    ''' Splits one line into a name (context) and a value (worduhuh) and hands both to validation
+    ''' Splits one line into a name (context) and a value (sValue) and hands both to validation
     ''' and the grid. This always happens, even if the Try failed or no split took place. In that
     ''' case the value is empty and the name is the whole line.
     ''' </summary>
     Private Sub adddata(ByVal context As String, ByVal sSeperator As String, ByVal iMap As Integer, ByVal sSection As String)
         Dim pos As Integer = 0
-        Dim worduhuh As String = ""
-        Dim strSplitNewLine As String = ""
-        Dim strSeparator As String = ""
+        Dim sValue As String = ""
         Try
             If Len(sSeperator) > 0 Then
                 Select Case sSeperator
@@ -360,7 +353,7 @@ Public Class DataParse
                         ' as "Gateway:" rely on the colon being kept.
                         If context.IndexOf("::") > 0 Then
                             pos = context.IndexOf(":") + 3
-                            worduhuh = Mid(context, pos)
+                            sValue = Mid(context, pos)
                             context = context.Substring(0, pos - 2)
                         ElseIf (context.IndexOf("GAICLI") > 0 Or context.IndexOf("CONFIGACTIVATOR") > 0 Or context.IndexOf("GAIUISERVER") > 0 Or context.IndexOf("GAIGW") > 0 Or context.IndexOf("GAIPHONE") > 0) _
                    And context.IndexOf(".") > 0 Then
@@ -368,11 +361,11 @@ Public Class DataParse
                             ' its trailing space become the value, and the rest of the line
                             ' becomes the name.
                             pos = context.IndexOf(" ") + 1
-                            worduhuh = Strings.Left(context, pos)
+                            sValue = Strings.Left(context, pos)
                             context = Mid(context, pos + 1)
                         Else
                             pos = context.IndexOf(":") + 3
-                            worduhuh = Mid(context, pos)
+                            sValue = Mid(context, pos)
                             context = context.Substring(0, pos - 2)
                         End If
 
@@ -384,12 +377,7 @@ Public Class DataParse
                                 ' that starts with "=" is not split.
                                 If context.IndexOf("=") > 0 Then
                                     pos = context.IndexOf("=") + 1 ' put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos + 1) ' put the data into the wourduhuh variable
-                                    Dim intDetour As Integer = 0
-                                    If worduhuh.IndexOf(" ") > 0 Then
-                                        intDetour = 0
-                                    End If
-
+                                    sValue = Mid(context, pos + 1) ' put the data into the sValue variable
                                     context = context.Substring(0, pos - 1)
                                     context = context.Replace("=", " ")
                                 End If
@@ -400,7 +388,7 @@ Public Class DataParse
                                 ' the value is "5".
                                 If context.IndexOf(" ") > 0 Then
                                     pos = context.IndexOf(" ") + 1 ' put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos + 1) ' put the data into the wourduhuh variable     
+                                    sValue = Mid(context, pos + 1) ' put the data into the sValue variable     
                                     context = context.Substring(0, pos - 1)
                                     If context.IndexOf("=") > 0 Then
                                         context = context.Replace("=", " ")
@@ -413,16 +401,16 @@ Public Class DataParse
                                 ' name drops the colon.
                                 If context.IndexOf(":") > 0 Then
                                     pos = context.IndexOf(":") + 2 ' put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos) ' put the data into the wourduhuh variable
+                                    sValue = Mid(context, pos) ' put the data into the sValue variable
                                     context = context.Substring(0, pos - 2)
                                 ElseIf context.IndexOf("=") > 0 Then
                                     pos = context.IndexOf("=") + 1 ' put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos + 1) ' put the data into the wourduhuh variable     
+                                    sValue = Mid(context, pos + 1) ' put the data into the sValue variable     
                                     ' Only the first word of the value is kept.
-                                    If worduhuh.IndexOf(" ") > 0 Then
-                                        Dim intDetour As Integer = 0
-                                        intDetour = worduhuh.IndexOf(" ")
-                                        worduhuh = worduhuh.Substring(0, intDetour)
+                                    If sValue.IndexOf(" ") > 0 Then
+                                        Dim intSpace As Integer = 0
+                                        intSpace = sValue.IndexOf(" ")
+                                        sValue = sValue.Substring(0, intSpace)
                                     End If
                                     context = context.Substring(0, pos - 1)
                                     context = context.Replace("=", " ")
@@ -434,30 +422,30 @@ Public Class DataParse
                                 ' taken after "=".
                                 If context.IndexOf(" ") > 0 And context.IndexOf("TIMEZONE") = -1 Then
                                     pos = context.IndexOf(" ") + 1 ' put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos + 1) ' put the data into the wourduhuh variable
+                                    sValue = Mid(context, pos + 1) ' put the data into the sValue variable
                                     If sSection = "AUDIO" Then
 
                                         ' Drops the unit and the one character before it. For "20
                                         ' ms", IndexOf gives 3 and the value becomes "20".
-                                        If worduhuh.IndexOf("ms") > 0 Then
+                                        If sValue.IndexOf("ms") > 0 Then
 
-                                            Dim intAudio As Integer = worduhuh.IndexOf("ms")
-                                            worduhuh = worduhuh.Substring(0, intAudio - 1)
+                                            Dim intAudio As Integer = sValue.IndexOf("ms")
+                                            sValue = sValue.Substring(0, intAudio - 1)
 
                                         End If
-                                        If worduhuh.IndexOf("fpp") > 0 Then
+                                        If sValue.IndexOf("fpp") > 0 Then
 
-                                            Dim intAudio As Integer = worduhuh.IndexOf("fpp")
-                                            worduhuh = worduhuh.Substring(0, intAudio - 1)
+                                            Dim intAudio As Integer = sValue.IndexOf("fpp")
+                                            sValue = sValue.Substring(0, intAudio - 1)
 
                                         End If
                                     End If
 
                                     ' Cuts the value at "*". For "5*", the value becomes "5".
-                                    If worduhuh.IndexOf("*") > 0 Then
+                                    If sValue.IndexOf("*") > 0 Then
 
-                                        Dim sindex As Integer = worduhuh.IndexOf("*")
-                                        worduhuh = worduhuh.Substring(0, sindex)
+                                        Dim sindex As Integer = sValue.IndexOf("*")
+                                        sValue = sValue.Substring(0, sindex)
                                     End If
                                     context = context.Substring(0, pos - 1)
                                     If context.IndexOf("=") > 0 Then
@@ -467,7 +455,7 @@ Public Class DataParse
                                     ' If there is no "=", pos is 0. The value is then the whole
                                     ' line, and the name is left unchanged.
                                     pos = context.IndexOf("=") + 1 '// put the name of the parameter into the context voriable
-                                    worduhuh = Mid(context, pos + 1) ' // put the data into the wourduhuh variable
+                                    sValue = Mid(context, pos + 1) ' // put the data into the sValue variable
                                     If pos > 0 Then
 
                                         context = context.Substring(0, pos - 1)
@@ -486,9 +474,9 @@ Public Class DataParse
             RaiseEvent onError(ex.ToString + " TMA Call Add Data  Error")
         End Try
 
-        DataValid.CheckData(context, worduhuh, sSection)
+        DataValid.CheckData(context, sValue, sSection)
 
-        RaiseEvent onSendDataGrid2(context, worduhuh)
+        RaiseEvent onSendDataGrid2(context, sValue)
 
 
     End Sub
@@ -514,10 +502,6 @@ Public Class DataParse
     ''' &gt; 0 ignores a marker at position 0 of the chunk.
     ''' </summary>
     Public Sub GetSocketData(ByVal data As String)
-        Dim intStartTelnet As Integer = 0
-        Dim strSeperator As String = ""
-        Dim strRemain As String = ""
-        Dim strSection As String = ""
         intStart = 0
 
         SetText(data)
@@ -559,7 +543,6 @@ Public Class DataParse
             End If
 
             If data.IndexOf("File") > 0 Then
-                strSection = "ACCESS"
                 Thread.Sleep(250)
 
                 send("Alarms show all")
