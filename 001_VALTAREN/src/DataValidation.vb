@@ -1,6 +1,6 @@
 Public Class DataValidation
     Public Event onError(ByVal Description As String)
-    Public CreateXML As New VoipPhoneLibrary.VOIPPhone
+    Public CreateXML As New VOIPPhoneLibrary.VOIPPhone
     Public strDHCP As String = " "
 
     Public Sub CheckData(ByVal sElementName As String, ByVal sValue As String, ByVal sSection As String)
@@ -77,7 +77,6 @@ Public Class DataValidation
                 ' Alarm section of VoIP Phone XML
             Case "ALARM"
                 Dim iReportIndex As Integer
-                Dim ialarmIndex As Integer
                 Dim iStatusIndex As Integer
                 Dim iOnIndex As Integer
                 Dim iOffIndex As Integer
@@ -1811,13 +1810,13 @@ Public Class DataValidation
 
         strTempString = ""
         ' Variable to store the array of characters
-        Dim arrayFamily() As Char
-        arrayFamily = data.ToCharArray
-        iLength = arrayFamily.Length
+        Dim arrayCharacters() As Char
+        arrayCharacters = data.ToCharArray
+        iLength = arrayCharacters.Length
 
         For iLoopVariable = 0 To iLength - 1
-            If arrayFamily(iLoopVariable) > "/"c And arrayFamily(iLoopVariable) < ":"c Then
-                strTempString = strTempString & arrayFamily(iLoopVariable).ToString
+            If arrayCharacters(iLoopVariable) > "/"c And arrayCharacters(iLoopVariable) < ":"c Then
+                strTempString = strTempString & arrayCharacters(iLoopVariable).ToString
             End If
         Next
 
@@ -1830,7 +1829,7 @@ Public Class DataValidation
         Try
             CreateXML.CurrentStatus.Add()
             ' voipphone.xml is written with the parameters
-            Dim WriteXML As New VoipPhoneLibrary.VOIPXMLProcessor
+            Dim WriteXML As New VOIPPhoneLibrary.VOIPXMLProcessor
             WriteXML.WriteXML(CreateXML)
 
             ' The polling thread lock is removed
@@ -1849,13 +1848,13 @@ Public Class DataValidation
 
         strTempString = ""
         ' Variable to store the array of characters
-        Dim arrayFamily() As Char
-        arrayFamily = data.ToCharArray
-        iLength = arrayFamily.Length
+        Dim arrayCharacters() As Char
+        arrayCharacters = data.ToCharArray
+        iLength = arrayCharacters.Length
 
         For iLoopVariable = 0 To iLength - 1
-            If arrayFamily(iLoopVariable) > "/"c And arrayFamily(iLoopVariable) < ":"c Then
-                strTempString = strTempString & arrayFamily(iLoopVariable).ToString
+            If arrayCharacters(iLoopVariable) > "/"c And arrayCharacters(iLoopVariable) < ":"c Then
+                strTempString = strTempString & arrayCharacters(iLoopVariable).ToString
             End If
         Next
 
