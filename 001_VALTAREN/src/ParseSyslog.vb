@@ -39,24 +39,13 @@ Public Class ParseSyslog
         Dim intHostIP As Integer = 0
         Dim I As Integer = 0
         Dim J As Integer = 0
-        Dim i1 As Integer = 0
-        Dim X As Integer = 0
+        Dim intCdr As Integer = 0
+        Dim intBracket As Integer = 0
         Dim str As String = ""
-        Dim ts As String = ""
-        Dim strHostSubString As String = ""
-        Dim strMsgRet As String = ""
-        Dim dtDateTime As String = ""
-        Dim strIPaddress As String = ""
-        Dim strTime As String = ""
-        Dim strDate As String = ""
         Dim arrList() As String
-        Dim strCDR As String = ""
-        Dim arrCDR() As String
-        Dim strMacAddress As String = ""
-        Dim strIPadress As String = ""
+        Dim strText As String = ""
         Dim intStartTime As Integer = 0
         Dim intEndTime As Integer = 0
-        Dim intTime As Integer = 0
         Dim bolValidate As Boolean = False
 
         'Syslog message must contain [Alarm: OR [CDR: dynamic code 
@@ -68,7 +57,7 @@ Public Class ParseSyslog
 
             ' If there is no "/", intHostIP is -1 and the loops below do not run.
             intHostIP = context.IndexOf("/")
-            I1 = context.IndexOf("cdr:")
+            intCdr = context.IndexOf("cdr:")
             'move pass hosthip
             I = intHostIP
             Do While I >= 1 And I <= 60
@@ -94,37 +83,37 @@ Public Class ParseSyslog
                 I -= 1
             Loop
 
-            strMacAddress = context
-            Dim strControl2 As String = ""
-            Dim strControl3 As String
+            strText = context
+            Dim strPrevious As String = ""
+            Dim strCurrent As String
             ' Any exception from here on is reported through CreateError with code "500" instead
             ' of reaching the caller. That includes exceptions thrown inside ParseHostName or
             ' ParseCallLog outside their own per-field Try blocks.
             Try
                 'Determine if Call Log CDR or Alarm and get index of either one
                 i = context.IndexOf("alarm:")
-                If i > I1 Then
+                If i > intCdr Then
                     intHostIP = i
                 Else
-                    intHostIP = I1
+                    intHostIP = intCdr
                 End If
                 If intHostIP < 1 Then
                     intHostIP = 10
                 End If
                 ' -----------clear out all of the sometimes blank data from VOIP record-----------
-                strMacAddress = strMacAddress.Replace(" ", ",")
+                strText = strText.Replace(" ", ",")
                 ' This removes the second of two adjacent commas within the first 15 characters.
-                ' Each removal clears strControl2, so a run like "a,,,b" becomes "a,,b", not
+                ' Each removal clears strPrevious, so a run like "a,,,b" becomes "a,,b", not
                 ' "a,b". The string shrinks as commas go, so a short message can make Substring
                 ' throw; the Catch below then reports it.
                 For J = 1 To intHostIP
-                    strControl3 = strMacAddress.Substring(J, 1)
+                    strCurrent = strText.Substring(J, 1)
                     'note "alarm" is missing the mac address and everything is off b one
-                    If strControl2 = "," And strControl3 = "," And J < 15 Then
-                        strMacAddress = strMacAddress.Remove(J, 1)
-                        strControl3 = ""
+                    If strPrevious = "," And strCurrent = "," And J < 15 Then
+                        strText = strText.Remove(J, 1)
+                        strCurrent = ""
                     End If
-                    strControl2 = strControl3
+                    strPrevious = strCurrent
                 Next J
                 intEndTime = intEndTime - intStartTime
                 If intEndTime > 1 Then
@@ -132,44 +121,44 @@ Public Class ParseSyslog
                 End If
 
                 'Host name process begin
-                arrList = strMacAddress.Split(",")
+                arrList = strText.Split(",")
                 For I = 0 To arrList.GetUpperBound(0)
                     Select Case I
 
                         Case 3
                             'hostname
-                            strMacAddress = arrList(I)
-                            bolValidate = DataValidation.IsValidData(strMacAddress, "HostName", 30, 0, "Char")
+                            strText = arrList(I)
+                            bolValidate = DataValidation.IsValidData(strText, "HostName", 30, 0, "Char")
                             If bolValidate = False Then
-                                CreateError("Failed to Validate Host Name " & strMacAddress, "500")
+                                CreateError("Failed to Validate Host Name " & strText, "500")
                             Else
-                                CreateXML.UnitConfiguration.HostName = strMacAddress
+                                CreateXML.UnitConfiguration.HostName = strText
                             End If
-                            RaiseEvent onDataArrival("Host Name " & strMacAddress & vbNewLine)
+                            RaiseEvent onDataArrival("Host Name " & strText & vbNewLine)
                         Case 4
                             'MAC Address
-                            strMacAddress = arrList(I)
+                            strText = arrList(I)
                             ' An empty serial becomes "NONE", so validation and the XML see a
                             ' non-empty value.
-                            If strMacAddress = "" Then strMacAddress = "NONE"
-                            bolValidate = DataValidation.IsValidData(strMacAddress, "SerialNumber", 30, 0, "Char")
+                            If strText = "" Then strText = "NONE"
+                            bolValidate = DataValidation.IsValidData(strText, "SerialNumber", 30, 0, "Char")
                             If bolValidate = False Then
-                                CreateError("Failed to Validate Unit serial number " & strMacAddress, "500")
+                                CreateError("Failed to Validate Unit serial number " & strText, "500")
                             Else
-                                CreateXML.PhoneProperties.UnitSerialNumber = strMacAddress
+                                CreateXML.PhoneProperties.UnitSerialNumber = strText
                             End If
-                            RaiseEvent onDataArrival("Unit serial number " & strMacAddress & vbNewLine)
+                            RaiseEvent onDataArrival("Unit serial number " & strText & vbNewLine)
                     End Select
                 Next I
                 ' A call log ("cdr:") goes to ParseCallLog, even inside "[...]"; otherwise the alarm
                 ' path takes any line with "alarm:" or "[" after index 0.
                 i = context.IndexOf("alarm:")
-                I1 = context.IndexOf("cdr:")
-                X = context.IndexOf("[")
-                If I1 < 1 And (i > 0 Or X > 0) Then
+                intCdr = context.IndexOf("cdr:")
+                intBracket = context.IndexOf("[")
+                If intCdr < 1 And (i > 0 Or intBracket > 0) Then
                     ParseHostName(context)
 
-                ElseIf I1 > 0 Then
+                ElseIf intCdr > 0 Then
                     ParseCallLog(context)
                 End If
 
@@ -190,22 +179,11 @@ Public Class ParseSyslog
         'clear everything out from last run-----------------------------------------
         Dim strAlarmCnt As String = ""
         Dim arrAlarm() As String
-        Dim strLen As String = ""
         Dim intString As Integer = 0
         Dim intAlarmsub As Integer = 0
         Dim i As Integer = 0
-        Dim strText As String = ""
-        Dim arrList() As String
-        Dim strValue As String = ""
         Dim strTime As String = ""
         Dim strDate As String = ""
-        Dim strIPaddress As String = ""
-        Dim strMac As String = ""
-        Dim strSyslog As String = ""
-        Dim strHostName As String = ""
-        Dim strx As String = ""
-        Dim strHex As String = ""
-        Dim strPort As String = ""
         Dim bolValidate As Boolean
         'Find [HostName] "[" Begin ']' End-----------------------------------------
         intString = context.IndexOf("[")
@@ -261,7 +239,6 @@ Public Class ParseSyslog
                         ' -1 and throws, so the Catch reports it.
                         strDate = Mid(strAlarmCnt, intAlarmsub + 2)
                         strTime = Mid(strAlarmCnt, 1, intAlarmsub)
-                        strValue = strTime & " " & strDate
                         'dd/mm/yy 02/10/1014 or MM/dd 2010/10/02
                         If Not DateTime.TryParseExact(strDate, "MM/dd", Nothing, Nothing, Nothing) And _
                             Not DateTime.TryParseExact(strDate, "dd/MM", Nothing, Nothing, Nothing) Or Not IsDate(strTime) Then
@@ -324,37 +301,14 @@ Public Class ParseSyslog
     Public Sub ParseCallLog(ByVal context As String)
         'clear everything out from last run-----------------------------------------
         Dim bolValidate As Boolean
-        Dim strCdr As String = ""
+        Dim strCDR As String = ""
         Dim arrCDR() As String
-        Dim strLen As String = ""
-        Dim intString As Integer = 0
-        Dim intCDRsub As Integer = 0
         Dim i As Integer = 0
-        Dim strText As String = ""
         Dim arrList() As String
         Dim strValue As String = ""
         Dim strTime As String = ""
-        Dim strDate As String = ""
-        Dim strIPaddress As String = ""
-        Dim strMac As String = ""
-        Dim strSyslog As String = ""
-        Dim strHostName As String = ""
-        Dim strx As String = ""
-        Dim strHex As String = ""
-        Dim strPort As String = ""
-        Dim dateEnglishCombo As DateTimeFormatInfo = DateTimeFormatInfo.CurrentInfo.Clone()
-        Dim locale As String
-        Dim strTime1 As String = ""
-        Dim strTime2 As String = ""
-        Dim strTime3 As String = ""
-        Dim strTime4 As String = ""
-        Dim strTime5 As String = ""
-        Dim strDisconnectedReason As String = ""
         Dim arrDisconnectedReason() As String
         Dim X As Integer = 0
-        Dim arrComma() As String
-        dateEnglishCombo.DateSeparator = "/"
-        dateEnglishCombo.TimeSeparator = ":"
         i = context.IndexOf("cdr:")
         ' i is 0-based, so Mid at i + 1 starts on the "c" of "cdr:". Element 0 therefore still
         ' carries the "cdr:" prefix.
@@ -420,8 +374,6 @@ Public Class ParseSyslog
                 Try
                     strCDR = arrList(i)
                     strValue = strCDR
-                    locale = System.Globalization.CultureInfo.CurrentCulture.Name
-
                     If Not DateTime.TryParseExact(strCDR, "MM/dd", Nothing, Nothing, Nothing) And _
                         Not DateTime.TryParseExact(strCDR, "dd/MM", Nothing, Nothing, Nothing) Then
                         CreateXML.CallLogNotification.Initiated = strCDR
