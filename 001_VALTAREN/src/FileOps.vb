@@ -16,11 +16,7 @@ Public Class FileOps
         Dim files() As FileInfo
         Dim MyDir As DirectoryInfo
         Dim sFileName As String = ""
-        Dim sOutPath As String
-        Dim sOutErrorPath As String
         Dim sOrderNumber As String
-        sOutPath = RegistryFunc.VOIPXMLOUTPath
-        sOutErrorPath = RegistryFunc.VOIPXMLOUTPath & "\XMLError"
         sOrderNumber = ""
 
         MyDir = New DirectoryInfo(RegistryFunc.VOIPXMLOUTPath)
@@ -40,7 +36,7 @@ Public Class FileOps
                 sFileName = ""
             Else
                 If System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath & "\" & sFileName) Then
-                    Call MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString & "\" & sFileName, RegistryFunc.sXMLPath & RegistryFunc.sXMLError & "\" & sFileName)
+                    Call MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath & "\" & sFileName, RegistryFunc.sXMLPath & RegistryFunc.sXMLError & "\" & sFileName)
                     Exit Sub
                 End If
             End If

@@ -32,7 +32,6 @@ Public Class ReadXML
     Public isFirstMainFormload As Boolean
     '---------------------------------------------------------------------------
     Public Sub XMLReadFile(ByVal strFileName As String)
-        Dim bolIPFound As Boolean = False
         ' These are shared fields, so they are cleared to keep a previous file's device from being
         ' reused. The error text below also reads them.
         SocketClient.strHostName = ""
@@ -65,7 +64,6 @@ Public Class ReadXML
                             End If
                         End If
                         If reader.Name = "Address" Then
-                            bolIPFound = True
                             ' Read moves to the element's content node; its Value is the address
                             ' text when the element holds plain text.
                             If reader.Read Then
@@ -102,12 +100,8 @@ Public Class ReadXML
     Public Sub CheckforXMLFile()
         Dim DirInfo As DirectoryInfo
         Dim files() As FileInfo
-        Dim file As FileInfo
         Dim strFile As String = ""
         Dim strFileType As String
-        Dim strProofFile As String = RegistryFunc.VOIPXMLOUTPath
-        Dim strError As String = RegistryFunc.VOIPXMLOUTPath + "\" + "XMLError"
-        Dim strXMLFileOut As String = ""
         Dim iFileCount As Integer
 
         DirInfo = New DirectoryInfo(RegistryFunc.VOIPXMLOUTPath)
@@ -135,10 +129,10 @@ Public Class ReadXML
                     Thread.Sleep(250) 'if we read too many files at once - os crashes.
                     'add this in so we do not hammer the os.
                     ' A PTType 99 job is already deleted by XMLReadFile.
-                    If System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath + "\" + strFile) Then MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLArchive + "\" + strFile)
+                    If System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath + "\" + strFile) Then MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLArchive + "\" + strFile)
                 ElseIf System.IO.File.Exists(RegistryFunc.VOIPXMLOUTPath + "\" + strFile) Then
 
-                    MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath.ToString + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLError + "\" + strFile)
+                    MovePhoneDoc(RegistryFunc.VOIPXMLOUTPath + "\" + strFile, RegistryFunc.sXMLPath + RegistryFunc.sXMLError + "\" + strFile)
 
 
                     Exit Sub
@@ -179,16 +173,11 @@ Public Class ReadXML
     ''' file if needed. Repeated names are appended again, not replaced.
     ''' </summary>
     Public Shared Sub writefile(ByVal Contents As String, ByVal sValue As String)
-        Dim s1 As String = "" 'this is the string to write
         Dim sAssign As String = " = " 'this is the string to write
-        Dim TestStr As String = ""
-        Dim i As Integer = 0
         Dim temp As String = System.IO.Directory.GetCurrentDirectory() 'get current dir
         Dim p As String 'declare path
-        Dim n As Integer = 0     'declare nchar
         Dim ostream As StreamWriter
         p = temp & "\Config.txt" 'add file name to end of path
-        n = 0
         ostream = File.AppendText(p) ' create stream to open file
         ostream.WriteLine(Contents & sAssign & sValue)
         ostream.Flush()
