@@ -9,12 +9,12 @@ Public Class StateObject
 
 
     ''' <summary>
-    ''' The array below is declared with upper bound 8092, so it holds 8093 bytes.
+    ''' The array below is declared with upper bound BufferSize, so it holds BufferSize + 1 bytes.
     ''' </summary>
     Public BufferSize As Integer = 8092
 
     ' Receive buffer.
-    Public buffer(8092) As Byte
+    Public buffer(BufferSize) As Byte
 
     ' Collection of Message Strings
     Public sb As New StringBuilder()
