@@ -1025,7 +1025,7 @@ namespace Parser
                 try
                 {
                     BuildXML.CallDate[intI - 2] = MM[intI] + "/" + DD[intI] + "/" + YY[intI];
-                    BuildXML.CallTime[intI - 2] = HH[intI] + ":" + mm[intI]; ;
+                    BuildXML.CallTime[intI - 2] = HH[intI] + ":" + mm[intI];
                     BuildXML.CallType[intI - 2] = sCallStatOri;
                     BuildXML.OutCome[intI - 2] = sCallStat;
                     BuildXML.CallPhoneNumber[intI - 2] = PhoneNumber[intI];
