@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports VOIPPhoneLibrary
 ''' <summary>
 ''' Parses one syslog line at a time. It raises onDataArrival for each field found and fills
